@@ -49,6 +49,7 @@ Public Class Releases
 
         'set current release row
         mlCurrentRow = dgRelease.CurrentRowIndex
+        If dgRelease.BindingContext(dgRelease.DataSource).Count = 0 Then mlCurrentRow = -1 'Mono's grid gives row 0 when it has none
         If mlCurrentRow >= 0 Then
             moRelease.ReleaseKey = dgRelease.Item(mlCurrentRow, dgReleaseCols.ReleaseKey).ToString
             moRelease.BuildReleaseNotes()
@@ -98,7 +99,6 @@ Public Class Releases
         cs.HeaderText = "Release ID"
         cs.MappingName = "ReleaseID"
         tsDefault.GridColumnStyles.Add(cs)
-        dgRelease.TableStyles.Add(tsDefault)
 
         cs = Nothing
 
@@ -109,7 +109,6 @@ Public Class Releases
         cs.MappingName = "DateInstalled"
         cs.Width = 175
         tsDefault.GridColumnStyles.Add(cs)
-        dgRelease.TableStyles.Add(tsDefault)
 
         cs = Nothing
 
@@ -279,6 +278,7 @@ Public Class Releases
                 .Subject = "Installer Error"
                 .Body = moRelease.GetLogText(mlReleaseKey)
             End With
+            mm.SendEmail(email)
         Catch ex As Exception
 
         End Try
@@ -326,6 +326,7 @@ Public Class Releases
             For Each dr In dv
                 If u.OverrideNull(dr("DateInstalled")).Length = 0 Then
                     lKey = u.OverrideNull(dr("ReleaseKey"), 0)
+                    mlReleaseKey = lKey
                     sReleaseID = u.OverrideNull(dr("ReleaseID"))
                     Try
                         If moRelease.InstallNow(lKey, False, True, True, True, True) = False Then
