@@ -3,18 +3,18 @@ Imports DORLEMEXUpdateManagerSupport
 'starts the program: opens the Releases window, and again for as long as it asks to be reloaded
 Public Class Start
 
-    Public mbReloadReleaseForm As Boolean = True
+    Public mbReloadReleaseForm As Boolean
 
     Public Shared Sub Main()
         Dim oStart As New Start
         Dim oSettings As New Config
 
-        While oStart.mbReloadReleaseForm
+        Do
             oStart.mbReloadReleaseForm = False
             Dim frm As New Releases(oSettings)
             frm.frmOpener = oStart
             Application.Run(frm)
-        End While
+        Loop While oStart.mbReloadReleaseForm
     End Sub
 
 End Class

@@ -71,21 +71,17 @@ Public Class Release
         msReleaseNotes = ""
         If IsNothing(dr) Then Return
 
-        Dim sb As New Text.StringBuilder
-        sb.AppendLine("Release " & u.OverrideNull(dr("ReleaseID")) & ", priority " & u.OverrideNull(dr("Priority")))
-        sb.AppendLine()
-        sb.AppendLine(u.OverrideNull(dr("Description")))
-        sb.AppendLine()
+        msReleaseNotes = "Release " & u.OverrideNull(dr("ReleaseID")) & ", priority " & u.OverrideNull(dr("Priority")) & vbNewLine & vbNewLine &
+            u.OverrideNull(dr("Description")) & vbNewLine & vbNewLine
         Dim aFiles() As DataRow = ReleaseFiles(ReleaseKey)
         If aFiles.Length = 0 Then
-            sb.AppendLine("This release has no files.")
+            msReleaseNotes &= "This release has no files." & vbNewLine
         Else
-            sb.AppendLine("Files:")
+            msReleaseNotes &= "Files:" & vbNewLine
             For Each drFile As DataRow In aFiles
-                sb.AppendLine(u.OverrideNull(drFile("InstallOrder")) & ". " & u.OverrideNull(drFile("FileName")) & " (" & PartName(u.OverrideNull(drFile("Type"), 0)) & ")")
+                msReleaseNotes &= u.OverrideNull(drFile("InstallOrder")) & ". " & u.OverrideNull(drFile("FileName")) & " (" & PartName(u.OverrideNull(drFile("Type"), 0)) & ")" & vbNewLine
             Next
         End If
-        msReleaseNotes = sb.ToString
     End Sub
 
     Public Function GetReleaseID(ByVal lReleaseKey As Long) As String
