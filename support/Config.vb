@@ -25,11 +25,11 @@ Public Class Config
         WebPath = u.OverrideNull(oSettings("WebPath"))
         TaskManagerPath = u.OverrideNull(oSettings("TaskManagerPath"))
         SMTPHost = u.OverrideNull(oSettings("SMTPHost"))
-        SMTPPort = u.OverrideBlank(u.OverrideNull(oSettings("SMTPPort")), 25)
+        SMTPPort = u.OverrideBlank(oSettings("SMTPPort"), 25)
         SMTPUserName = u.OverrideNull(oSettings("SMTPUserName"))
         SMTPPassword = u.OverrideNull(oSettings("SMTPPassword"))
         SMTPAuthMethod = u.OverrideNull(oSettings("SMTPAuthMethod"))
-        SMTPSSL = u.OverrideBlank(u.OverrideNull(oSettings("SMTPSSL")), False)
+        SMTPSSL = u.OverrideBlank(oSettings("SMTPSSL"), False)
     End Sub
 
 End Class

@@ -139,8 +139,10 @@ Public Class Release
             ReleaseDataSet.Merge(oServer)
 
             For Each drFile As DataRow In oServer.ReleaseFile.Rows
-                Dim sName As String = GetReleaseID(drFile("ReleaseKey")) & "/" & u.OverrideNull(drFile("FileName"))
-                Dim sFile As String = InstallFile(GetReleaseID(drFile("ReleaseKey")), u.OverrideNull(drFile("FileName")))
+                Dim sReleaseID As String = GetReleaseID(drFile("ReleaseKey"))
+                Dim sFileName As String = u.OverrideNull(drFile("FileName"))
+                Dim sName As String = sReleaseID & "/" & sFileName
+                Dim sFile As String = InstallFile(sReleaseID, sFileName)
                 If bForce OrElse Not u.FileExists(sFile) Then
                     Try
                         u.FolderExists(Path.GetDirectoryName(sFile), True)
