@@ -295,7 +295,7 @@ Public Class Releases
     Private Sub UpdateStatusWindow(ByVal ms As String)
 
         If u.FileExists(AppDomain.CurrentDomain.SetupInformation.ApplicationBase & "LogMessages.txt") Then
-            Dim oWrite As StreamWriter = New StreamWriter(AppDomain.CurrentDomain.SetupInformation.ApplicationBase & "Messages.txt", True)
+            Dim oWrite As StreamWriter = New StreamWriter(AppDomain.CurrentDomain.SetupInformation.ApplicationBase & "LogMessages.txt", True)
             With oWrite
                 Try
                     .WriteLine(ms)
@@ -425,7 +425,7 @@ Public Class Releases
         End If
 
         'if we have a requires release, check to see if that has been imported. If not, we don't continue
-        If sRequiresRelease.Length > 0 And dv.Count > 0 Then
+        If sRequiresRelease.Length > 0 Then
             dv.RowFilter = "ReleaseID = '" & sRequiresRelease.Replace("'", "''") & "'"
             If Not dv.Count > 0 Then
                 MsgBox("This release requires release " & sRequiresRelease & " to be imported first.")

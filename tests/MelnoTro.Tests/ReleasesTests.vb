@@ -84,10 +84,13 @@ Public Class ReleasesTests
     <Fact>
     Public Sub ImportARelease_RefusesWhatTheCodeRefuses()
         Dim oSettings As Config = CleanSettings()
+        Dim sRequires As String = MakeZip("ReleaseData.xml", "<Release ReleaseKey=""8"" ReleaseID=""2026.08"" RequiresRelease=""2026.07"" />")
+        Dim frm As Releases = Open(oSettings)
+        frm.OpenFileDialog1.FileName = sRequires 'while no release is imported yet
+        Assert.Equal({"This release requires release 2026.07 to be imported first."}, Click(frm.cmdImport))
         Dim ds As New Data
         AddRelease(ds, 5, "2026.05")
         Seed(ds)
-        Dim frm As Releases = Open(oSettings)
         Dim sNoZip As String = Path.Combine(Folder, "Server", "release.zip")
         Directory.CreateDirectory(Path.GetDirectoryName(sNoZip))
         File.WriteAllText(sNoZip, "no zip")
@@ -95,7 +98,7 @@ Public Class ReleasesTests
             {sNoZip, "Unable to open the Release File: " & sNoZip},
             {MakeZip("schema.sql", "select 1;"), "ReleaseData.xml is missing from release file"},
             {MakeZip("ReleaseData.xml", "<Release ReleaseKey=""8"" ReleaseID=""..\..\x"" />"), "ReleaseData.xml is invalid"},
-            {MakeZip("ReleaseData.xml", "<Release ReleaseKey=""8"" ReleaseID=""2026.08"" RequiresRelease=""2026.07"" />"), "This release requires release 2026.07 to be imported first."}}
+            {sRequires, "This release requires release 2026.07 to be imported first."}}
 
         For Each oRefusal As KeyValuePair(Of String, String) In asRefusals
             frm.OpenFileDialog1.FileName = oRefusal.Key
